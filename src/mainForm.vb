@@ -1,0 +1,683 @@
+Imports System.IO
+Imports System.Xml
+Imports System.Net
+Imports System.Text.RegularExpressions
+Imports System.Threading
+Imports System.Reflection
+
+Public Class mainForm
+
+    Private tvXML As XmlDocument
+    Private settingsXML As XmlDocument
+    Private oldTvXML As XmlDocument
+    ''' <summary>
+    ''' The thread is created unstarted so that the Closing handler always has an object to call
+    ''' Abort on. A Thread object cannot be started twice, so btnStart_Click replaces it with a new
+    ''' one for each run.
+    ''' </summary>
+    Private importThread As New Thread(AddressOf StartImport)
+    Private appDir As String = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
+    Private selectShowFrm As SelectShow
+    Private episodeListFrm As New EpisodeList
+    Private showName As String
+    Private showURL As String
+    Private season As String
+    Private episodeURL As String
+    Private rootDir As String
+    Public seasonRootDir As String
+    Private totalFiles As Integer
+    Private missingFiles As Integer
+    Private EpisodeTitles As ArrayList
+    Private EpisodeURLS As ArrayList
+
+    Private Sub btnBrowseSource_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowseSource.Click
+        If sourceBrowse.ShowDialog = DialogResult.OK Then
+            Dim pathText As String = sourceBrowse.SelectedPath
+            Dim lvItem As ListViewItem
+            If pathText <> "" Then
+                For Each lvItem In lstPaths.Items
+                    ' The duplicate check compares exact strings, so paths that differ only in
+                    ' case are both kept.
+                    If lvItem.SubItems.Item(0).Text = pathText Then
+                        Exit Sub
+                    End If
+                Next
+
+                lstPaths.Items.Add(pathText)
+            End If
+        End If
+    End Sub
+
+    Public Sub ListEpisodes(ByVal root As String)
+        EpisodeURLS = New ArrayList()
+        EpisodeTitles = New ArrayList()
+        Dim files As String() = Directory.GetFiles(root)
+        episodeListFrm.ClearList()
+        episodeListFrm.Text = "Episode List: " & showName & ", Season " & season
+
+        ' The value "none" skips the download, so files are listed without episode titles.
+        If episodeURL <> "none" Then
+            statusBar.Text = "Downloading list of episodes for '" & showName & ", Season " & season & "'"
+            Dim WebSite As String = getWebSite(episodeURL)
+            If WebSite = Nothing Then
+                Exit Sub
+            End If
+
+            Dim epRegEx As String
+
+            ' A missing episodeRegex element is not reported here. The next block then fails on
+            ' the same node and shows the message.
+            Try
+                epRegEx = settingsXML.SelectSingleNode("//episodeRegex").InnerText
+            Catch ex As Exception
+            End Try
+
+            Dim epRegExOptions As RegexOptions
+            Try
+                ' A missing attribute throws and falls into the catch below. Any value that
+                ' compares equal to 1 turns the option on.
+                If settingsXML.SelectSingleNode("//episodeRegex").Attributes("singleline").Value = 1 Then
+                    epRegExOptions = epRegExOptions Or RegexOptions.Singleline
+                End If
+
+                If settingsXML.SelectSingleNode("//episodeRegex").Attributes("ignorecase").Value = 1 Then
+                    epRegExOptions = epRegExOptions Or RegexOptions.IgnoreCase
+                End If
+            Catch ex As Exception
+                MsgBox("The episodeRegex element in the settings.xml file is missing some attributes.")
+                Exit Sub
+            End Try
+
+            ' The settings regex must supply named groups url and episodeTitle, and a group that
+            ' is absent yields an empty string. Titles and URLs are filled in parallel, so index n
+            ' in one list matches index n in the other.
+            Dim EpisodeMatches As MatchCollection = Regex.Matches(WebSite, epRegEx, epRegExOptions)
+            Dim Match As Match
+            Dim MatchCounter As Integer = 1
+            For Each Match In EpisodeMatches
+                EpisodeURLS.Add(Match.Groups("url").Value)
+                EpisodeTitles.Add(Match.Groups("episodeTitle").Value)
+                episodeListFrm.AddEpisode("S" & season & " E" & MatchCounter & " - " & Match.Groups("episodeTitle").Value)
+                MatchCounter += 1
+            Next
+
+            ' Only a shortfall is counted. For example, 22 listed episodes and 20 files in the
+            ' folder add 2. Note that files counts every file, whatever its extension.
+            If EpisodeMatches.Count > files.Length Then
+                missingFiles += EpisodeMatches.Count - files.Length
+            End If
+        End If
+
+        Dim file As String
+        Dim extension As String
+        For Each file In files
+            Try
+                Dim file_info As FileInfo = New FileInfo(file)
+                Dim extArray As String() = txtExtensions.Text.Split(",")
+
+                For Each extension In extArray
+                    ' Dots and case are ignored on both sides, so ".AVI" matches either "avi" or "
+                    ' .avi" in the list.
+                    If file_info.Extension.Replace(".", "").ToLower = extension.Trim.Replace(".", "").ToLower Then
+                        If episodeURL <> "" Then
+                            rootDir = file.Substring(0, file.LastIndexOf("\"))
+
+                            Dim filenameRegEx As String
+                            Try
+                                filenameRegEx = settingsXML.SelectSingleNode("//filenameRegex").InnerText
+                            Catch ex As Exception
+                                MsgBox("The filenameRegex element in the settings.xml file does not exist.")
+                                Exit Sub
+                            End Try
+
+                            Dim filenameRegExOptions As RegexOptions = Nothing
+                            Try
+                                If settingsXML.SelectSingleNode("//filenameRegex").Attributes("singleline").Value = 1 Then
+                                    filenameRegExOptions = filenameRegExOptions Or RegexOptions.Singleline
+                                End If
+
+                                If settingsXML.SelectSingleNode("//filenameRegex").Attributes("ignorecase").Value = 1 Then
+                                    filenameRegExOptions = filenameRegExOptions Or RegexOptions.IgnoreCase
+                                End If
+                            Catch ex As Exception
+                                MsgBox("The filenameRegex element in the settings.xml file is missing some attributes.")
+                                Exit Sub
+                            End Try
+
+                            Dim filenameMatches As MatchCollection = Regex.Matches(file.Substring(file.LastIndexOf("\") + 1), filenameRegEx, filenameRegExOptions)
+
+                            If filenameMatches.Count > 0 Then
+                                Dim Index As Integer = 1
+                                ' The episode group is converted to a number. A file with episode
+                                ' "07" goes into slot 6; otherwise the file goes into slot 0.
+                                If filenameMatches(0).Groups("episode").Value > 0 Then
+                                    Index = filenameMatches(0).Groups("episode").Value
+                                End If
+
+                                episodeListFrm.InsertFilenameAt(Index - 1, file.Substring(file.LastIndexOf("\") + 1))
+                            Else
+                                episodeListFrm.AddFilename(file.Substring(file.LastIndexOf("\") + 1))
+                            End If
+                        End If
+
+                        ' The loop stops at the first matching extension, so each file is listed
+                        ' at most once.
+                        Exit For
+                    End If
+                Next
+            Catch ex As Exception
+                statusBar.Text = "Error Occurred! - Please read log.txt for more details."
+                WriteToLog(ex.ToString)
+            End Try
+        Next
+    End Sub
+
+    Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
+        If saveXMLFile.ShowDialog = DialogResult.OK Then
+            Dim filePath As String = saveXMLFile.FileName
+
+            If filePath <> "" Then
+                txtXMLPath.Text = filePath
+            End If
+        End If
+    End Sub
+
+    Private Sub StartImport()
+        Dim version As String
+
+        If lstPaths.Items.Count < 1 Then
+            MsgBox("Please add a path to your TV Episodes first.")
+            EnableForm()
+
+            btnStart.Text = "Start!"
+            Exit Sub
+        End If
+
+        ' Settings are written back before the scan starts. If saving fails, a warning is logged
+        ' and the import still goes ahead.
+        Try
+            If chkRename.Checked = True Then
+                settingsXML.SelectSingleNode("//rename").Attributes("use").Value = "1"
+            Else
+                settingsXML.SelectSingleNode("//rename").Attributes("use").Value = "0"
+            End If
+
+            If chkCapitalise.Checked = True Then
+                settingsXML.SelectSingleNode("//rename").Attributes("capitalise").Value = "1"
+            Else
+                settingsXML.SelectSingleNode("//rename").Attributes("capitalise").Value = "0"
+            End If
+
+            ' The pattern is stored as CDATA so its angle-bracket tokens stay literal in the file.
+            ' Clearing InnerText first means repeated saves do not pile up sections.
+            Dim newRename As XmlCDataSection = settingsXML.CreateCDataSection(txtRename.Text)
+            settingsXML.SelectSingleNode("//rename").InnerText = ""
+            settingsXML.SelectSingleNode("//rename").AppendChild(newRename)
+
+            If lstPaths.Items.Count > 0 Then
+                ' RemoveAll also drops the attributes on paths. The path children are then rebuilt
+                ' in list order.
+                settingsXML.SelectSingleNode("//paths").RemoveAll()
+
+                Dim lvItem As ListViewItem
+                Dim newPath As XmlNode
+                For Each lvItem In lstPaths.Items
+                    newPath = settingsXML.CreateElement("path")
+                    newPath.InnerText = lvItem.Text
+                    settingsXML.SelectSingleNode("//paths").AppendChild(newPath)
+                Next
+            End If
+
+            settingsXML.SelectSingleNode("//fileextensions").InnerText = txtExtensions.Text
+            settingsXML.SelectSingleNode("//saveto").InnerText = txtXMLPath.Text
+
+            settingsXML.Save(appDir & "\settings.xml")
+        Catch ex As Exception
+            MsgBox(ex.ToString)
+            WriteToLog("WARNING: Settings could not be saved to settings.xml file.")
+        End Try
+
+        ' The catalogue is rebuilt from scratch on every run. The root is database, followed by
+        ' sortorder, template and the scanned paths.
+        tvXML = New XmlDocument
+        tvXML.AppendChild(tvXML.CreateElement("database"))
+
+        Dim sortorder As XmlNode = tvXML.CreateElement("sortorder")
+        sortorder.InnerText = "display"
+        tvXML.SelectSingleNode("//database").AppendChild(sortorder)
+
+        Dim template As XmlNode = tvXML.CreateElement("template")
+        template.InnerText = "tv"
+        tvXML.SelectSingleNode("//database").AppendChild(template)
+
+        Dim paths As XmlNode = tvXML.CreateElement("paths")
+        Dim path As XmlNode
+        Dim lvpath As ListViewItem
+        For Each lvpath In lstPaths.Items
+            path = tvXML.CreateElement("path")
+            path.InnerText = lvpath.SubItems.Item(0).Text
+            paths.AppendChild(path)
+        Next
+        tvXML.SelectSingleNode("//database").AppendChild(paths)
+
+        Try
+            Dim lvItem As ListViewItem
+            For Each lvItem In lstPaths.Items
+                If Directory.Exists(lvItem.SubItems.Item(0).Text) Then
+                    Dim dir_info As String
+                    For Each dir_info In Directory.GetDirectories(lvItem.SubItems.Item(0).Text)
+                        ' This is reset for each show folder so that a URL from the previous show
+                        ' never carries over.
+                        episodeURL = ""
+                        statusBar.Text = "Searching for show: " & dir_info.Substring(dir_info.LastIndexOf("\") + 1)
+
+                        ' The search term is the show folder's own name, with spaces written as
+                        ' %20.
+                        Dim WebSite As String = getWebSite("http://www.tv.com/search.php?type=11&stype=program&qs=" & dir_info.Substring(dir_info.LastIndexOf("\") + 1).Replace(" ", "%20") & "&tag=filter;tv_shows")
+                        ' Nothing means the download failed. In that case the whole import stops,
+                        ' not just this folder.
+                        If WebSite = Nothing Then
+                            EnableForm()
+                            btnStart.Text = "Start!"
+                            Exit Sub
+                        End If
+
+                        Dim showRegEx As String
+                        Try
+                            showRegEx = settingsXML.SelectSingleNode("//showRegex").InnerText
+                        Catch ex As Exception
+                            MsgBox("The showRegex element in the settings.xml file does not exist.")
+                            Exit Sub
+                        End Try
+
+                        Dim showRegExOptions As RegexOptions = Nothing
+                        Try
+                            If settingsXML.SelectSingleNode("//showRegex").Attributes("singleline").Value = 1 Then
+                                showRegExOptions = showRegExOptions Or RegexOptions.Singleline
+                            End If
+
+                            If settingsXML.SelectSingleNode("//showRegex").Attributes("ignorecase").Value = 1 Then
+                                showRegExOptions = showRegExOptions Or RegexOptions.IgnoreCase
+                            End If
+                        Catch ex As Exception
+                            MsgBox("The showRegex element in the settings.xml file is missing some attributes.")
+                        End Try
+
+                        Dim shownameMatches As MatchCollection = Regex.Matches(WebSite, showRegEx, showRegExOptions)
+
+                        ' With several matches the user chooses one, and SelectedItem is used as
+                        ' an index into the matches in the order they were added. With no matches,
+                        ' the folder name becomes the show name and the URL is left empty.
+                        If shownameMatches.Count > 1 Then
+                            selectShowFrm = New SelectShow
+                            selectShowFrm.FolderPath = dir_info.Substring(dir_info.LastIndexOf("\") + 1)
+
+                            Dim Match As Match
+                            For Each Match In shownameMatches
+                                selectShowFrm.AddShow(Match.Groups("show").Value)
+                            Next
+
+                            selectShowFrm.ShowDialog(Me)
+
+                            showURL = shownameMatches(selectShowFrm.SelectedItem).Groups("url").Value
+                            showName = shownameMatches(selectShowFrm.SelectedItem).Groups("show").Value
+                        ElseIf shownameMatches.Count = 1 Then
+                            showURL = shownameMatches(0).Groups("url").Value
+                            showName = shownameMatches(0).Groups("show").Value
+                        Else
+                            showURL = ""
+                            showName = dir_info.Substring(dir_info.LastIndexOf("\") + 1)
+                        End If
+
+                        tvXML.SelectSingleNode("//database").AppendChild(recurseFolders(dir_info))
+                    Next
+                End If
+            Next
+
+            ' Unless a full re-scan is requested, catalogue items whose parameter path no longer
+            ' exists as a file or folder are dropped.
+            If chkRescan.Checked = False Then
+                Dim parameterNode As XmlNode
+                Dim parameterCount As Integer = tvXML.SelectNodes("//parameter").Count
+                Dim parameterProgress As Integer = 0
+
+                For Each parameterNode In tvXML.SelectNodes("//parameter")
+                    ' For example, 50 of 200 parameters done shows 25%. If there are no parameters
+                    ' the loop never runs, so there is no division by zero.
+                    statusBar.Text = "Scanning for missing files..." & Math.Round(100 / parameterCount * parameterProgress) & "%"
+
+                    If parameterNode.InnerText <> "" Then
+                        If (Not File.Exists(parameterNode.InnerText) And Not Directory.Exists(parameterNode.InnerText)) Then
+                            tvXML.RemoveChild(tvXML.SelectSingleNode("//item[parameter=""" & parameterNode.InnerText & """]"))
+                        End If
+                    End If
+
+                    parameterProgress += 1
+                Next
+            End If
+
+            statusBar.Text = "Import complete!"
+            ' The declaration is added last, just before saving, so that it sits ahead of the
+            ' database root.
+            Dim xmlDeclaration As XmlDeclaration = tvXML.CreateXmlDeclaration("1.0", "utf-8", String.Empty)
+            Dim root As XmlElement = tvXML.DocumentElement
+            tvXML.InsertBefore(xmlDeclaration, root)
+            tvXML.Save(txtXMLPath.Text)
+            statusBar.Text = "Import complete! XML Saved."
+
+            EnableForm()
+            btnStart.Text = "Start!"
+
+            tvXML = Nothing
+        Catch ex1 As ThreadAbortException
+            Exit Sub
+        Catch ex As Exception
+            WriteToLog(ex.ToString)
+            statusBar.Text = "Error Occurred! - Please read log.txt for more details."
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Returns Nothing on any failure, and callers test for Nothing. A WebException is shown to the
+    ''' user, while other errors are only logged.
+    ''' </summary>
+    Private Function getWebSite(ByVal URL As String) As String
+        Try
+            Dim request As HttpWebRequest = WebRequest.Create(URL)
+            Dim response As HttpWebResponse = request.GetResponse
+            Dim reader As StreamReader = New StreamReader(response.GetResponseStream)
+            Return reader.ReadToEnd
+        Catch ex As WebException
+            MsgBox("TVMan was unable to download information from the internet." & Chr(13) & "Please ensure you are connected to the internet and TVMan.exe is not being blocked by a firewall.")
+            statusBar.Text = "Unable to connect to the internet..."
+            Return Nothing
+        Catch ex As Exception
+            WriteToLog(ex.ToString)
+            Exit Function
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' This adds to totalFiles without resetting it, so the caller must zero it first. It recurses
+    ''' into every subfolder. A pattern like *.avi also matches longer extensions that start with
+    ''' avi.
+    ''' </summary>
+    Private Sub ImportCount(ByVal dir_info As DirectoryInfo)
+        Dim ext As String
+        Dim Dir As DirectoryInfo
+        For Each ext In txtExtensions.Text.Split(",")
+            totalFiles = totalFiles + dir_info.GetFiles("*." & ext.Trim.Replace(".", "")).Length
+        Next
+        For Each Dir In dir_info.GetDirectories()
+            ImportCount(Dir)
+        Next Dir
+    End Sub
+
+    ''' <summary>
+    ''' A Thread defaults to a foreground thread, so a running import would keep the process alive
+    ''' after the window closes. Any exception from Abort is ignored.
+    ''' </summary>
+    Private Sub mainForm_Close(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        Try
+            importThread.Abort()
+        Catch ex As Exception
+            'do nothing
+        End Try
+    End Sub
+
+    Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemove.Click
+        If lstPaths.SelectedItems.Count > 0 Then
+            ' Only the first selected row is removed, since lstPaths allows a single selection.
+            If lstPaths.SelectedItems.Item(0).SubItems.Item(0).Text <> "" Then
+                lstPaths.Items.RemoveAt(lstPaths.SelectedIndices.Item(0))
+            End If
+        End If
+    End Sub
+
+    Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
+        ' DisableForm turns off btnBrowseSource, so a disabled browse button means an import is
+        ' running. Clicking the button in that state cancels the import instead of starting one.
+        If btnBrowseSource.Enabled = False Then
+            importThread.Abort()
+
+            btnStart.Text = "Start!"
+            EnableForm()
+            statusBar.Text = "Cancelled!"
+        Else
+            If txtXMLPath.Text <> "" Then
+                ' STA is set before Start because this thread opens the SelectShow dialog, and
+                ' Windows Forms dialogs expect a single-threaded apartment.
+                If importThread Is Nothing Then
+                    importThread = New Thread(AddressOf StartImport)
+                    importThread.ApartmentState = ApartmentState.STA
+                    importThread.Start()
+                ElseIf importThread.IsAlive = False Then
+                    Try
+                        importThread = New Thread(AddressOf StartImport)
+                        importThread.ApartmentState = ApartmentState.STA
+                        importThread.Start()
+                    Catch ex As Exception
+
+                    End Try
+                End If
+
+                DisableForm()
+                btnStart.Text = "Cancel!"
+            Else
+                MsgBox("Please enter the path to the TV database XML file.")
+            End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Truncates log.txt at each start, because Append is False here.
+    ''' </summary>
+    Private Sub mainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        WriteToLog("Started TVMan...", False)
+
+        settingsXML = New XmlDocument
+        ' The resolver is removed so loading never fetches external DTDs or entities.
+        settingsXML.XmlResolver = Nothing
+        ' If the file is missing or invalid, settingsXML stays empty. Each lookup below then
+        ' throws and falls back to its default in its own catch.
+        If File.Exists(appDir & "\settings.xml") Then
+            Try
+                settingsXML.Load(appDir & "\settings.xml")
+            Catch ex As Exception
+                MsgBox("The settings.xml file is invalid. Please check the format of the settings.xml file for any XML mistakes.")
+            End Try
+        Else
+            MsgBox("The settings.xml file does not exist. Please make sure the settings.xml file is in the same folder as TVMan.exe")
+        End If
+
+        Try
+            Dim pathNodes As XmlNodeList = settingsXML.SelectNodes("//path")
+            Dim pathNode As XmlNode
+            For Each pathNode In pathNodes
+                lstPaths.Items.Add(pathNode.InnerText)
+            Next
+        Catch ex As Exception
+            WriteToLog("WARNING: Path settings could not be loaded from the setting.xml file. Please check the XML format.")
+        End Try
+
+        Try
+            txtExtensions.Text = settingsXML.SelectSingleNode("//fileextensions").InnerText
+        Catch ex As Exception
+            txtExtensions.Text = "avi, mpg, mpeg"
+            WriteToLog("WARNING: Filename extensions settings could not be loaded from the setting.xml file. Please check the XML format.")
+        End Try
+
+        Try
+            txtXMLPath.Text = settingsXML.SelectSingleNode("//saveto").InnerText
+
+            oldTvXML = New XmlDocument
+            oldTvXML.XmlResolver = Nothing
+            If File.Exists(txtXMLPath.Text) Then
+                oldTvXML.Load(txtXMLPath.Text)
+            Else
+                ' With no earlier catalogue on disk, a full re-scan is forced.
+                chkRescan.Checked = True
+            End If
+        Catch ex As Exception
+            txtXMLPath.Text = "c:\tv.xml"
+            WriteToLog("WARNING: XML save path settings could not be loaded from the setting.xml file. Please check the XML format.")
+        End Try
+
+        Try
+            ' The stored values are "1" and "0", which CBool turns into True and False.
+            chkRename.Checked = CBool(settingsXML.SelectSingleNode("//rename").Attributes("use").Value)
+            txtRename.Text = settingsXML.SelectSingleNode("//rename").InnerText
+            chkCapitalise.Checked = CBool(settingsXML.SelectSingleNode("//rename").Attributes("capitalise").Value)
+        Catch ex As Exception
+            chkRename.Checked = False
+            txtRename.Text = "<seasonxx>x<epnumxx> - <eptitle>"
+            WriteToLog("WARNING: Rename settings could not be loaded from the setting.xml file. Please check the XML format.")
+        End Try
+
+        Try
+            Dim episodeArtUse As Boolean = CBool(settingsXML.SelectSingleNode("//episodeArt").Attributes("use").Value)
+
+            chkEpisodeCoverart.Checked = episodeArtUse
+        Catch ex As Exception
+            chkEpisodeCoverart.Checked = False
+            WriteToLog("WARNING: Episode coverart settings could not be loaded from the setting.xml file. Please check the XML format.")
+        End Try
+
+        txtRename.ContextMenu = mnuRename
+    End Sub
+
+    Private Sub DisableForm()
+        btnBrowseSource.Enabled = False
+        btnRemove.Enabled = False
+        txtExtensions.Enabled = False
+        txtXMLPath.Enabled = False
+        btnSave.Enabled = False
+        txtRename.Enabled = False
+        chkRename.Enabled = False
+        chkEpisodeCoverart.Enabled = False
+        chkRescan.Enabled = False
+        chkCapitalise.Enabled = False
+    End Sub
+
+    Private Sub EnableForm()
+        btnBrowseSource.Enabled = True
+        btnRemove.Enabled = True
+        txtExtensions.Enabled = True
+        txtXMLPath.Enabled = True
+        btnSave.Enabled = True
+        txtRename.Enabled = True
+        chkRename.Enabled = True
+        chkEpisodeCoverart.Enabled = True
+        chkRescan.Enabled = True
+        chkCapitalise.Enabled = True
+    End Sub
+
+    ''' <summary>
+    ''' Both lists are trimmed at the same index to keep titles and URLs aligned. An index out of
+    ''' range is ignored.
+    ''' </summary>
+    Public Sub RemoveEpisode(ByVal episodeIndex As Integer)
+        Try
+            EpisodeTitles.RemoveAt(episodeIndex)
+            EpisodeURLS.RemoveAt(episodeIndex)
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Backslash, slash and colon become "-", and * ? &lt; &gt; | and double quote are dropped. For
+    ''' example, "Who? Part 1/2: End" gives "Who Part 1-2- End". An empty name returns Nothing, not
+    ''' "".
+    ''' </summary>
+    Public Function GetLegalFileName(ByVal FileName As String) As String
+        Dim Counter As Integer
+        Dim LegalName As String
+        For Counter = 0 To FileName.Length - 1 Step 1
+            Select Case FileName.Substring(Counter, 1)
+                Case "\"
+                    LegalName = LegalName & "-"
+                Case "/"
+                    LegalName = LegalName & "-"
+                Case ":"
+                    LegalName = LegalName & "-"
+                Case "*"
+
+                Case "?"
+
+                Case "<"
+
+                Case ">"
+
+                Case "|"
+
+                Case Chr(34)
+
+                Case Else
+                    LegalName = LegalName & FileName.Substring(Counter, 1)
+            End Select
+        Next
+
+        Return LegalName
+    End Function
+
+    ''' <summary>
+    ''' For example, "&lt;b&gt;Pilot&lt;/b&gt;&amp;nbsp; (1)" gives "Pilot (1)". Runs of whitespace
+    ''' collapse to a single space, and the ends are not trimmed.
+    ''' </summary>
+    Public Function removeHTML(ByVal text As String) As String
+        Dim RE As Regex
+        Dim REOptions As RegexOptions
+        REOptions = RegexOptions.Singleline Or RegexOptions.IgnoreCase
+
+        text = Regex.Replace(text, "<.*?>", "")
+        text = Regex.Replace(text, "&nbsp;", " ")
+        text = Regex.Replace(text, "\s+", " ")
+
+        Return text
+    End Function
+
+    Public Sub WriteToLog(ByVal msg As String, Optional ByVal Append As Boolean = True)
+        Dim Log As New StreamWriter((appDir & "\log.txt"), Append)
+
+        Log.WriteLine("[" & Now() & "] " & msg)
+        Log.Close()
+    End Sub
+
+    ''' <summary>
+    ''' The current selection is removed first so that the token replaces it. The caret then moves
+    ''' past the token: a caret at 3 with "&lt;show&gt;" ends at 9.
+    ''' </summary>
+    Private Sub InsertIntoRename(ByVal text As String)
+        Dim carPos = txtRename.SelectionStart()
+
+        txtRename.SelectedText = ""
+        txtRename.Text = txtRename.Text.Substring(0, txtRename.SelectionStart) + text + txtRename.Text.Substring(txtRename.SelectionStart)
+
+        txtRename.SelectionStart = carPos + text.Length
+    End Sub
+
+    Private Sub mnuSeasonxx_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSeasonxx.Click
+        InsertIntoRename("<seasonxx>")
+    End Sub
+
+    Private Sub mnuSeasonx_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSeasonx.Click
+        InsertIntoRename("<seasonx>")
+    End Sub
+
+    Private Sub mnuEpxx_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEpxx.Click
+        InsertIntoRename("<epnumxx>")
+    End Sub
+
+    Private Sub mnuEpx_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEpx.Click
+        InsertIntoRename("<epnumx>")
+    End Sub
+
+    Private Sub mnuEpTitle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuEpTitle.Click
+        InsertIntoRename("<eptitle>")
+    End Sub
+
+    Private Sub mnuShowName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuShowName.Click
+        InsertIntoRename("<show>")
+    End Sub
+End Class
