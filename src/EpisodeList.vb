@@ -170,7 +170,8 @@ Public Class EpisodeList
 
     ''' <summary>
     ''' Past the end, a file-only row is appended. An empty slot at listPosition is filled in place.
-    ''' Otherwise filenames from listPosition down shift one row and the row count stays the same.
+    ''' Otherwise filenames from listPosition down shift one row, and a filename pushed out of the
+    ''' last row goes on a new file-only row at the end.
     ''' </summary>
     Public Sub InsertFilenameAt(ByVal listPosition As Integer, ByVal value As String)
         Dim tmp2 As String
@@ -199,6 +200,7 @@ Public Class EpisodeList
 
                     iCount = iCount + 1
                 Next
+                If tmp <> "" Then AddFilename(tmp)
             End If
         End If
     End Sub

@@ -5,8 +5,7 @@ Module main
     ''' </summary>
     <STAThread()> _
     Public Sub Main()
-        ' Set the apartment state to STA
-        System.Threading.Thread.CurrentThread.ApartmentState = Threading.ApartmentState.STA
+        ' The STAThread attribute has already set the apartment state to STA
         ' Initialize the main form
         Dim mf As New mainForm()
         Application.Run(mf)

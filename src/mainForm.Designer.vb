@@ -185,7 +185,7 @@ Partial Class mainForm
         Me.btnStart.FlatStyle = System.Windows.Forms.FlatStyle.System
         Me.btnStart.Location = New System.Drawing.Point(380, 253)
         Me.btnStart.Name = "btnStart"
-        Me.btnStart.Size = New System.Drawing.Size(92, 23)
+        Me.btnStart.Size = New System.Drawing.Size(92, 24)
         Me.btnStart.TabIndex = 13
         Me.btnStart.Text = "Start!"
         '

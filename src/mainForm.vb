@@ -120,7 +120,7 @@ Public Class mainForm
                     ' .avi" in the list.
                     If file_info.Extension.Replace(".", "").ToLower = extension.Trim.Replace(".", "").ToLower Then
                         If episodeURL <> "" Then
-                            rootDir = file.Substring(0, file.LastIndexOf("\"))
+                            rootDir = file.Substring(0, file.LastIndexOf(Path.DirectorySeparatorChar))
 
                             Dim filenameRegEx As String
                             Try
@@ -144,7 +144,7 @@ Public Class mainForm
                                 Exit Sub
                             End Try
 
-                            Dim filenameMatches As MatchCollection = Regex.Matches(file.Substring(file.LastIndexOf("\") + 1), filenameRegEx, filenameRegExOptions)
+                            Dim filenameMatches As MatchCollection = Regex.Matches(file.Substring(file.LastIndexOf(Path.DirectorySeparatorChar) + 1), filenameRegEx, filenameRegExOptions)
 
                             If filenameMatches.Count > 0 Then
                                 Dim Index As Integer = 1
@@ -154,9 +154,9 @@ Public Class mainForm
                                     Index = filenameMatches(0).Groups("episode").Value
                                 End If
 
-                                episodeListFrm.InsertFilenameAt(Index - 1, file.Substring(file.LastIndexOf("\") + 1))
+                                episodeListFrm.InsertFilenameAt(Index - 1, file.Substring(file.LastIndexOf(Path.DirectorySeparatorChar) + 1))
                             Else
-                                episodeListFrm.AddFilename(file.Substring(file.LastIndexOf("\") + 1))
+                                episodeListFrm.AddFilename(file.Substring(file.LastIndexOf(Path.DirectorySeparatorChar) + 1))
                             End If
                         End If
 
@@ -269,11 +269,11 @@ Public Class mainForm
                         ' This is reset for each show folder so that a URL from the previous show
                         ' never carries over.
                         episodeURL = ""
-                        statusBar.Text = "Searching for show: " & dir_info.Substring(dir_info.LastIndexOf("\") + 1)
+                        statusBar.Text = "Searching for show: " & dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
                         ' The search term is the show folder's own name, with spaces written as
                         ' %20.
-                        Dim WebSite As String = getWebSite("http://www.tv.com/search.php?type=11&stype=program&qs=" & dir_info.Substring(dir_info.LastIndexOf("\") + 1).Replace(" ", "%20") & "&tag=filter;tv_shows")
+                        Dim WebSite As String = getWebSite("http://www.tv.com/search.php?type=11&stype=program&qs=" & dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1).Replace(" ", "%20") & "&tag=filter;tv_shows")
                         ' Nothing means the download failed. In that case the whole import stops,
                         ' not just this folder.
                         If WebSite = Nothing Then
@@ -310,7 +310,7 @@ Public Class mainForm
                         ' the folder name becomes the show name and the URL is left empty.
                         If shownameMatches.Count > 1 Then
                             selectShowFrm = New SelectShow
-                            selectShowFrm.FolderPath = dir_info.Substring(dir_info.LastIndexOf("\") + 1)
+                            selectShowFrm.FolderPath = dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
                             Dim Match As Match
                             For Each Match In shownameMatches
@@ -326,7 +326,7 @@ Public Class mainForm
                             showName = shownameMatches(0).Groups("show").Value
                         Else
                             showURL = ""
-                            showName = dir_info.Substring(dir_info.LastIndexOf("\") + 1)
+                            showName = dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
                         End If
 
                         tvXML.SelectSingleNode("//database").AppendChild(recurseFolders(dir_info))
@@ -348,7 +348,7 @@ Public Class mainForm
 
                     If parameterNode.InnerText <> "" Then
                         If (Not File.Exists(parameterNode.InnerText) And Not Directory.Exists(parameterNode.InnerText)) Then
-                            tvXML.RemoveChild(tvXML.SelectSingleNode("//item[parameter=""" & parameterNode.InnerText & """]"))
+                            parameterNode.ParentNode.ParentNode.RemoveChild(parameterNode.ParentNode)
                         End If
                     End If
 
@@ -378,16 +378,136 @@ Public Class mainForm
     End Sub
 
     ''' <summary>
+    ''' Returns the catalogue item of a folder, holding one item per subfolder and then one per
+    ''' episode file. A folder that directly holds a file with a listed extension is a season: its
+    ''' files are matched to the episodes in the Episode List dialog, and renamed when Rename is on.
+    ''' </summary>
+    Private Function recurseFolders(ByVal folder As String) As XmlNode
+        Dim item As XmlNode = tvXML.CreateElement("item")
+        ' The show folder shows the show name. The call for a subfolder sets its own name below.
+        item.AppendChild(tvXML.CreateElement("display")).InnerText = showName
+        item.AppendChild(tvXML.CreateElement("parameter")).InnerText = folder
+
+        Dim isSeason As Boolean = False
+        Dim folderFile As String
+        Dim extension As String
+        For Each folderFile In Directory.GetFiles(folder)
+            For Each extension In txtExtensions.Text.Split(",")
+                If Path.GetExtension(folderFile).Replace(".", "").ToLower = extension.Trim.Replace(".", "").ToLower Then
+                    isSeason = True
+                End If
+            Next
+        Next
+
+        ' Unless a full re-scan is asked for, a season already in the old catalogue is kept as it is.
+        If isSeason And chkRescan.Checked = False Then
+            Dim oldItem As XmlNode = oldTvXML.SelectSingleNode("//item[parameter=""" & folder & """]")
+            If Not oldItem Is Nothing Then
+                Return tvXML.ImportNode(oldItem, True)
+            End If
+        End If
+
+        Dim subFolder As String
+        For Each subFolder In Directory.GetDirectories(folder)
+            Dim subItem As XmlNode = item.AppendChild(recurseFolders(subFolder))
+            subItem.SelectSingleNode("display").InnerText = Path.GetFileName(subFolder)
+        Next
+
+        If isSeason = False Then
+            Return item
+        End If
+
+        ' "Season 02" is season 2. A folder with no number in its name is season 1.
+        Dim seasonNumber As Match = Regex.Match(Path.GetFileName(folder), "\d+")
+        season = "1"
+        If seasonNumber.Success Then
+            season = CInt(seasonNumber.Value).ToString
+        End If
+
+        seasonRootDir = folder
+        If showURL = "" Then
+            episodeURL = "none"
+        Else
+            episodeURL = showURL.Replace("summary.html", "episode_listings.html?season=" & season)
+        End If
+        totalFiles = 0
+        missingFiles = 0
+        ImportCount(New DirectoryInfo(folder))
+        ListEpisodes(folder)
+        statusBar.Text = showName & ", Season " & season & ": " & totalFiles & " files, " & missingFiles & " episodes missing"
+
+        ' Closing the dialog by its title bar counts as Skip.
+        episodeListFrm.myCaller = Me
+        episodeListFrm.CloseState = False
+        episodeListFrm.ShowDialog(Me)
+
+        If episodeListFrm.CloseState = False Then
+            Return item
+        End If
+
+        ' Episode rows are numbered in order, and the k-th one takes the k-th title. A spanned file
+        ' is renamed from its first row only, and its later rows use the new name.
+        Dim newPaths As New Hashtable
+        Dim episodeNumber As Integer = 0
+        Dim i As Integer
+        For i = 0 To episodeListFrm.TotalEpisodes - 1
+            Dim title As String = ""
+            Dim hasEpisode As Boolean = episodeListFrm.Episode(i) <> ""
+            If hasEpisode Then
+                title = removeHTML(EpisodeTitles(episodeNumber))
+                episodeNumber += 1
+            End If
+
+            Dim fileName As String = episodeListFrm.Filename(i)
+            If fileName <> "" Then
+                Dim filePath As String = Path.Combine(folder, fileName)
+                If episodeListFrm.Spanned(i) And newPaths.ContainsKey(fileName) Then
+                    filePath = newPaths(fileName)
+                ElseIf chkRename.Checked And hasEpisode Then
+                    Dim newName As String = txtRename.Text.Replace("<seasonxx>", season.PadLeft(2, "0"c)).Replace("<seasonx>", season)
+                    newName = newName.Replace("<epnumxx>", episodeNumber.ToString("00")).Replace("<epnumx>", episodeNumber.ToString)
+                    newName = GetLegalFileName(newName.Replace("<eptitle>", title).Replace("<show>", showName))
+                    If chkCapitalise.Checked Then
+                        newName = StrConv(newName, VbStrConv.ProperCase)
+                    End If
+                    newName = Path.Combine(folder, newName & Path.GetExtension(fileName))
+                    If newName <> filePath Then
+                        File.Move(filePath, newName)
+                    End If
+                    filePath = newName
+                End If
+                newPaths(fileName) = filePath
+
+                ' A file-only row shows its file name, and an episode row the text ListEpisodes lists.
+                Dim display As String = fileName
+                If hasEpisode Then
+                    display = "S" & season & " E" & episodeNumber & " - " & title
+                End If
+                Dim episodeItem As XmlNode = item.AppendChild(tvXML.CreateElement("item"))
+                episodeItem.AppendChild(tvXML.CreateElement("display")).InnerText = display
+                episodeItem.AppendChild(tvXML.CreateElement("parameter")).InnerText = filePath
+                If chkEpisodeCoverart.Checked Then
+                    episodeItem.AppendChild(tvXML.CreateElement("image")).InnerText = Path.Combine(appDir, "images", "episode.png")
+                End If
+            End If
+        Next
+
+        Return item
+    End Function
+
+    ''' <summary>
     ''' Returns Nothing on any failure, and callers test for Nothing. A WebException is shown to the
-    ''' user, while other errors are only logged.
+    ''' user, while other errors are only logged. Under Mono, Cancel! during a download also ends in
+    ''' a WebException, which is not shown, so that the abort goes on.
     ''' </summary>
     Private Function getWebSite(ByVal URL As String) As String
         Try
             Dim request As HttpWebRequest = WebRequest.Create(URL)
             Dim response As HttpWebResponse = request.GetResponse
             Dim reader As StreamReader = New StreamReader(response.GetResponseStream)
-            Return reader.ReadToEnd
-        Catch ex As WebException
+            getWebSite = reader.ReadToEnd
+            response.Close()
+        Catch ex As WebException When (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) = 0
             MsgBox("TVMan was unable to download information from the internet." & Chr(13) & "Please ensure you are connected to the internet and TVMan.exe is not being blocked by a firewall.")
             statusBar.Text = "Unable to connect to the internet..."
             Return Nothing
