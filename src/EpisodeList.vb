@@ -281,6 +281,10 @@ Public Class EpisodeList
                         For Each lvi In item.SubItems
                             lvi.BackColor = Color.Violet
                         Next
+                        ' A row with a file on the way may have reset the selected row to White.
+                        For Each lvi In lstEpisodes.Items(listPosition).SubItems
+                            lvi.BackColor = Color.Violet
+                        Next
                         Exit For
                     Else
                         Dim lvi As ListViewItem.ListViewSubItem
@@ -322,6 +326,14 @@ Public Class EpisodeList
     Private Sub btnRemoveEp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveEp.Click
         If lstEpisodes.SelectedIndices.Count <= 0 Then Exit Sub
         Dim listPosition As Integer = CInt(lstEpisodes.SelectedIndices(0))
+        ' EpisodeTitles holds the episode rows' titles only, so the episode's index there counts the
+        ' episode rows above it. A file-only row has no episode, and -1 drops nothing.
+        Dim episodeIndex As Integer = -1
+        If Episode(listPosition) <> "" Then
+            For i As Integer = 0 To listPosition
+                If Episode(i) <> "" Then episodeIndex += 1
+            Next
+        End If
         ' The mirror of removing a file: a row with no file is dropped, otherwise only the episode
         ' text is blanked.
         If lstEpisodes.Items(listPosition).SubItems(1).Text = "" Then
@@ -330,7 +342,7 @@ Public Class EpisodeList
             lstEpisodes.Items(listPosition).SubItems(0).Text = ""
         End If
         ' delete episode from list
-        myCaller.RemoveEpisode(listPosition)
+        myCaller.RemoveEpisode(episodeIndex)
         ' select next item
         If lstEpisodes.Items.Count - 1 < listPosition Then Exit Sub
         ' Selects whatever row now sits at the old index. Nothing is selected when the last row

@@ -37,8 +37,10 @@ Public Class Harness
         End If
         ui = New Thread(AddressOf main.Main)
         ui.SetApartmentState(ApartmentState.STA)
+        ui.IsBackground = True
         ui.Start()
-        Form = WaitFor(Of mainForm)()
+        ' Loading ends by giving the rename box its menu; with no settings.xml a message stops it.
+        Form = WaitFor(Of mainForm)(Function(f) root Is Nothing OrElse f.txtRename.ContextMenu IsNot Nothing)
     End Sub
 
     ''' <summary>START runs the stand-in on the port the program was given; other words are
@@ -82,7 +84,7 @@ Public Class Harness
             End Try
             Thread.Sleep(50)
         Loop
-        Throw New TimeoutException("No " & GetType(T).Name & " window " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & ":" & f.Visible & ":" & f.Text & ":" & If(TypeOf f Is mainForm, CType(f, mainForm).statusBar.Text, ""))))
+        Throw New TimeoutException(File.ReadAllText(Path.Combine(AppDir, "log.txt")) & "No " & GetType(T).Name & " window " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & ":" & f.Visible & ":" & f.Text & ":" & If(TypeOf f Is mainForm, CType(f, mainForm).statusBar.Text, ""))))
     End Function
 
     ''' <summary>Does a user's action on the thread that owns the window.</summary>
@@ -90,29 +92,33 @@ Public Class Harness
         window.Invoke(New MethodInvoker(Sub() action(window)))
     End Sub
 
-    ''' <summary>Waits for the next window of type T, acts on it and waits until it is gone.</summary>
-    Public Shared Sub Answer(Of T As Form)(ByVal action As Action(Of T))
-        Dim window As T = WaitFor(Of T)()
+    ''' <summary>Waits for the next window of type T, acts on it and waits until its modal loop has
+    ''' ended (or it shows another title).</summary>
+    Public Shared Sub Answer(Of T As Form)(ByVal action As Action(Of T), Optional ByVal fits As Func(Of T, Boolean) = Nothing)
+        Dim window As T = WaitFor(fits)
         Dim title As String = window.Text
         Act(window, action)
         Dim until As Date = Now.AddSeconds(10)
-        Do While window.Visible And window.Text = title And Now < until
+        Do While window.Modal And window.Text = title And Now < until
             Thread.Sleep(50)
         Loop
     End Sub
 
     ''' <summary>Waits for a message box and closes it, returning its text.</summary>
     Public Shared Function Message() As String
-        Dim box As Form = WaitFor(Of Form)(Function(f) f.GetType.Name = "MessageBoxForm")
-        Message = box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
-        Act(box, Sub(b) b.Close())
+        Dim text As String = Nothing
+        Answer(Of Form)(Sub(box)
+                            text = box.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)
+                            box.Close()
+                        End Sub, Function(f) f.GetType.Name = "MessageBoxForm")
+        Return text
     End Function
 
     Public Shared ReadOnly OK As Action(Of EpisodeList) = Sub(list) list.btnOK.PerformClick()
 
     ''' <summary>Presses Start!, gives each answer in turn and waits until the import has ended.</summary>
     Public Sub Import(ByVal ParamArray answers As Action())
-        Act(Form, Sub(f) f.btnStart.PerformClick())
+        Form.BeginInvoke(New MethodInvoker(AddressOf Form.btnStart.PerformClick))
         For Each answer As Action In answers
             answer()
         Next
