@@ -57,7 +57,7 @@ Public Class mainForm
 
         ' The value "none" skips the download, so files are listed without episode titles.
         If episodeURL <> "none" Then
-            statusBar.Text = "Downloading list of episodes for '" & showName & ", Season " & season & "'"
+            SetStatus("Downloading list of episodes for '" & showName & ", Season " & season & "'")
             Dim WebSite As String = getWebSite(episodeURL)
             If WebSite = Nothing Then
                 Exit Sub
@@ -166,7 +166,7 @@ Public Class mainForm
                     End If
                 Next
             Catch ex As Exception
-                statusBar.Text = "Error Occurred! - Please read log.txt for more details."
+                SetStatus("Error Occurred! - Please read log.txt for more details.")
                 WriteToLog(ex.ToString)
             End Try
         Next
@@ -269,7 +269,7 @@ Public Class mainForm
                         ' This is reset for each show folder so that a URL from the previous show
                         ' never carries over.
                         episodeURL = ""
-                        statusBar.Text = "Searching for show: " & dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
+                        SetStatus("Searching for show: " & dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1))
 
                         ' The search term is the show folder's own name, with spaces written as
                         ' %20.
@@ -344,7 +344,7 @@ Public Class mainForm
                 For Each parameterNode In tvXML.SelectNodes("//parameter")
                     ' For example, 50 of 200 parameters done shows 25%. If there are no parameters
                     ' the loop never runs, so there is no division by zero.
-                    statusBar.Text = "Scanning for missing files..." & Math.Round(100 / parameterCount * parameterProgress) & "%"
+                    SetStatus("Scanning for missing files..." & Math.Round(100 / parameterCount * parameterProgress) & "%")
 
                     If parameterNode.InnerText <> "" Then
                         If (Not File.Exists(parameterNode.InnerText) And Not Directory.Exists(parameterNode.InnerText)) Then
@@ -356,14 +356,14 @@ Public Class mainForm
                 Next
             End If
 
-            statusBar.Text = "Import complete!"
+            SetStatus("Import complete!")
             ' The declaration is added last, just before saving, so that it sits ahead of the
             ' database root.
             Dim xmlDeclaration As XmlDeclaration = tvXML.CreateXmlDeclaration("1.0", "utf-8", String.Empty)
             Dim root As XmlElement = tvXML.DocumentElement
             tvXML.InsertBefore(xmlDeclaration, root)
             tvXML.Save(txtXMLPath.Text)
-            statusBar.Text = "Import complete! XML Saved."
+            SetStatus("Import complete! XML Saved.")
 
             EnableForm()
             btnStart.Text = "Start!"
@@ -373,7 +373,7 @@ Public Class mainForm
             Exit Sub
         Catch ex As Exception
             WriteToLog(ex.ToString)
-            statusBar.Text = "Error Occurred! - Please read log.txt for more details."
+            SetStatus("Error Occurred! - Please read log.txt for more details.")
         End Try
     End Sub
 
@@ -434,7 +434,7 @@ Public Class mainForm
         missingFiles = 0
         ImportCount(New DirectoryInfo(folder))
         ListEpisodes(folder)
-        statusBar.Text = showName & ", Season " & season & ": " & totalFiles & " files, " & missingFiles & " episodes missing"
+        SetStatus(showName & ", Season " & season & ": " & totalFiles & " files, " & missingFiles & " episodes missing")
 
         ' Closing the dialog by its title bar counts as Skip.
         episodeListFrm.myCaller = Me
@@ -509,7 +509,7 @@ Public Class mainForm
             response.Close()
         Catch ex As WebException When (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) = 0
             MsgBox("TVMan was unable to download information from the internet." & Chr(13) & "Please ensure you are connected to the internet and TVMan.exe is not being blocked by a firewall.")
-            statusBar.Text = "Unable to connect to the internet..."
+            SetStatus("Unable to connect to the internet...")
             Return Nothing
         Catch ex As Exception
             WriteToLog(ex.ToString)
@@ -679,7 +679,19 @@ Public Class mainForm
         chkCapitalise.Enabled = False
     End Sub
 
+    ''' <summary>
+    ''' The import thread changes the window through these two, on the window's own thread: under
+    ''' Mono, painting a control from two threads at once throws or corrupts memory.
+    ''' </summary>
+    Private Sub SetStatus(ByVal text As String)
+        statusBar.Invoke(New MethodInvoker(Sub() statusBar.Text = text))
+    End Sub
+
     Private Sub EnableForm()
+        If InvokeRequired Then
+            Invoke(New MethodInvoker(AddressOf EnableForm))
+            Exit Sub
+        End If
         btnBrowseSource.Enabled = True
         btnRemove.Enabled = True
         txtExtensions.Enabled = True

@@ -20,6 +20,10 @@ Public Class Harness
     ''' </summary>
     Public Sub New(ByVal root As String, Optional ByVal rename As Boolean = False, Optional ByVal capitalise As Boolean = False, Optional ByVal art As Boolean = False, Optional ByVal pattern As String = Nothing)
         If standInProcess Is Nothing Then StandIn("START")
+        ' The windows of earlier tests are finalized now, not while this one paints (Mono's drawing
+        ' library is not safe across threads).
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Me.Root = root
         Dim settingsFile As String = Path.Combine(AppDir, "settings.xml")
         File.Delete(settingsFile)
@@ -58,7 +62,7 @@ Public Class Harness
             Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & port)
             AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() standInProcess.Kill()
         End If
-        standInProcess = Diagnostics.Process.Start("mono", """" & Path.Combine(AppDir, "TvCom.exe") & """ " & port)
+        standInProcess = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(AppDir, "TvCom.exe") & """ " & port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Thread.Sleep(1500)
     End Sub
 
@@ -84,7 +88,7 @@ Public Class Harness
             End Try
             Thread.Sleep(50)
         Loop
-        Throw New TimeoutException(File.ReadAllText(Path.Combine(AppDir, "log.txt")) & "No " & GetType(T).Name & " window " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & ":" & f.Visible & ":" & f.Text & ":" & If(TypeOf f Is mainForm, CType(f, mainForm).statusBar.Text, ""))))
+        Throw New TimeoutException("No " & GetType(T).Name & " window " & String.Join(",", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & ":" & f.Visible & ":" & f.Text & ":" & If(TypeOf f Is mainForm, CType(f, mainForm).statusBar.Text, ""))))
     End Function
 
     ''' <summary>Does a user's action on the thread that owns the window.</summary>
