@@ -189,7 +189,7 @@ Public Class mainForm
             MsgBox("Please add a path to your TV Episodes first.")
             EnableForm()
 
-            btnStart.Text = "Start!"
+            btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
             Exit Sub
         End If
 
@@ -278,7 +278,7 @@ Public Class mainForm
                         ' not just this folder.
                         If WebSite = Nothing Then
                             EnableForm()
-                            btnStart.Text = "Start!"
+                            btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
                             Exit Sub
                         End If
 
@@ -366,7 +366,7 @@ Public Class mainForm
             SetStatus("Import complete! XML Saved.")
 
             EnableForm()
-            btnStart.Text = "Start!"
+            btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
 
             tvXML = Nothing
         Catch ex1 As ThreadAbortException
@@ -680,8 +680,9 @@ Public Class mainForm
     End Sub
 
     ''' <summary>
-    ''' The import thread changes the window through these two, on the window's own thread: under
-    ''' Mono, painting a control from two threads at once throws or corrupts memory.
+    ''' The import thread changes the window through these (and sets Start! back the same way), on
+    ''' the window's own thread: under Mono, painting a control from two threads at once throws or
+    ''' corrupts memory.
     ''' </summary>
     Private Sub SetStatus(ByVal text As String)
         statusBar.Invoke(New MethodInvoker(Sub() statusBar.Text = text))
