@@ -317,7 +317,9 @@ Public Class mainForm
                                 selectShowFrm.AddShow(Match.Groups("show").Value)
                             Next
 
-                            selectShowFrm.ShowDialog(Me)
+                            ' Shown on the window's thread while this one waits: under Mono two threads
+                            ' pumping windows at once crash now and then.
+                            Invoke(New MethodInvoker(Sub() selectShowFrm.ShowDialog(Me)))
 
                             showURL = shownameMatches(selectShowFrm.SelectedItem).Groups("url").Value
                             showName = shownameMatches(selectShowFrm.SelectedItem).Groups("show").Value
@@ -436,10 +438,11 @@ Public Class mainForm
         ListEpisodes(folder)
         SetStatus(showName & ", Season " & season & ": " & totalFiles & " files, " & missingFiles & " episodes missing")
 
-        ' Closing the dialog by its title bar counts as Skip.
+        ' Closing the dialog by its title bar counts as Skip. Like Select Show, it is shown on the
+        ' window's thread while this one waits.
         episodeListFrm.myCaller = Me
         episodeListFrm.CloseState = False
-        episodeListFrm.ShowDialog(Me)
+        Invoke(New MethodInvoker(Sub() episodeListFrm.ShowDialog(Me)))
 
         If episodeListFrm.CloseState = False Then
             Return item
@@ -565,7 +568,7 @@ Public Class mainForm
             statusBar.Text = "Cancelled!"
         Else
             If txtXMLPath.Text <> "" Then
-                ' STA is set before Start because this thread opens the SelectShow dialog, and
+                ' STA is set before Start because this thread opens message boxes, and
                 ' Windows Forms dialogs expect a single-threaded apartment.
                 If importThread Is Nothing Then
                     importThread = New Thread(AddressOf StartImport)
