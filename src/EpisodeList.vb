@@ -441,19 +441,23 @@ Public Class EpisodeList
         End If
     End Sub
 
+    ''' <summary>
+    ''' The row's colour is its episode cell's, which Spanned reads, so a row gets back its filename
+    ''' cell's colour: Violet where Span marked it.
+    ''' </summary>
     Private Sub ResetListviewColor()
         Dim lvAfter As ListViewItem
         For Each lvAfter In lstEpisodes.Items
             Dim backColor As Color = lvAfter.BackColor
             If Not backColor.Equals(Color.Empty) Then
-                lvAfter.BackColor = Color.Empty
+                lvAfter.BackColor = lvAfter.SubItems(1).BackColor
                 lvAfter.ForeColor = Color.Empty
             End If
         Next
     End Sub
 
     Private Sub ResetListviewitemColor(ByVal item As ListViewItem)
-        item.BackColor = Color.Empty
+        item.BackColor = item.SubItems(1).BackColor
         item.ForeColor = Color.Empty
     End Sub
 

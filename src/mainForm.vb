@@ -52,8 +52,8 @@ Public Class mainForm
         EpisodeURLS = New ArrayList()
         EpisodeTitles = New ArrayList()
         Dim files As String() = Directory.GetFiles(root)
-        episodeListFrm.ClearList()
-        episodeListFrm.Text = "Episode List: " & showName & ", Season " & season
+        Invoke(New MethodInvoker(Sub() episodeListFrm.ClearList()))
+        Invoke(New MethodInvoker(Sub() episodeListFrm.Text = "Episode List: " & showName & ", Season " & season))
 
         ' The value "none" skips the download, so files are listed without episode titles.
         If episodeURL <> "none" Then
@@ -84,7 +84,7 @@ Public Class mainForm
                     epRegExOptions = epRegExOptions Or RegexOptions.IgnoreCase
                 End If
             Catch ex As Exception
-                MsgBox("The episodeRegex element in the settings.xml file is missing some attributes.")
+                Invoke(New MethodInvoker(Sub() MsgBox("The episodeRegex element in the settings.xml file is missing some attributes.")))
                 Exit Sub
             End Try
 
@@ -97,7 +97,7 @@ Public Class mainForm
             For Each Match In EpisodeMatches
                 EpisodeURLS.Add(Match.Groups("url").Value)
                 EpisodeTitles.Add(Match.Groups("episodeTitle").Value)
-                episodeListFrm.AddEpisode("S" & season & " E" & MatchCounter & " - " & Match.Groups("episodeTitle").Value)
+                Invoke(New MethodInvoker(Sub() episodeListFrm.AddEpisode("S" & season & " E" & MatchCounter & " - " & Match.Groups("episodeTitle").Value)))
                 MatchCounter += 1
             Next
 
@@ -126,7 +126,7 @@ Public Class mainForm
                             Try
                                 filenameRegEx = settingsXML.SelectSingleNode("//filenameRegex").InnerText
                             Catch ex As Exception
-                                MsgBox("The filenameRegex element in the settings.xml file does not exist.")
+                                Invoke(New MethodInvoker(Sub() MsgBox("The filenameRegex element in the settings.xml file does not exist.")))
                                 Exit Sub
                             End Try
 
@@ -140,7 +140,7 @@ Public Class mainForm
                                     filenameRegExOptions = filenameRegExOptions Or RegexOptions.IgnoreCase
                                 End If
                             Catch ex As Exception
-                                MsgBox("The filenameRegex element in the settings.xml file is missing some attributes.")
+                                Invoke(New MethodInvoker(Sub() MsgBox("The filenameRegex element in the settings.xml file is missing some attributes.")))
                                 Exit Sub
                             End Try
 
@@ -154,9 +154,9 @@ Public Class mainForm
                                     Index = filenameMatches(0).Groups("episode").Value
                                 End If
 
-                                episodeListFrm.InsertFilenameAt(Index - 1, file.Substring(file.LastIndexOf(Path.DirectorySeparatorChar) + 1))
+                                Invoke(New MethodInvoker(Sub() episodeListFrm.InsertFilenameAt(Index - 1, file.Substring(file.LastIndexOf(Path.DirectorySeparatorChar) + 1))))
                             Else
-                                episodeListFrm.AddFilename(file.Substring(file.LastIndexOf(Path.DirectorySeparatorChar) + 1))
+                                Invoke(New MethodInvoker(Sub() episodeListFrm.AddFilename(file.Substring(file.LastIndexOf(Path.DirectorySeparatorChar) + 1))))
                             End If
                         End If
 
@@ -186,7 +186,7 @@ Public Class mainForm
         Dim version As String
 
         If lstPaths.Items.Count < 1 Then
-            MsgBox("Please add a path to your TV Episodes first.")
+            Invoke(New MethodInvoker(Sub() MsgBox("Please add a path to your TV Episodes first.")))
             EnableForm()
 
             btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
@@ -233,7 +233,7 @@ Public Class mainForm
 
             settingsXML.Save(appDir & "\settings.xml")
         Catch ex As Exception
-            MsgBox(ex.ToString)
+            Invoke(New MethodInvoker(Sub() MsgBox(ex.ToString)))
             WriteToLog("WARNING: Settings could not be saved to settings.xml file.")
         End Try
 
@@ -286,7 +286,9 @@ Public Class mainForm
                         Try
                             showRegEx = settingsXML.SelectSingleNode("//showRegex").InnerText
                         Catch ex As Exception
-                            MsgBox("The showRegex element in the settings.xml file does not exist.")
+                            Invoke(New MethodInvoker(Sub() MsgBox("The showRegex element in the settings.xml file does not exist.")))
+                            EnableForm()
+                            btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
                             Exit Sub
                         End Try
 
@@ -300,7 +302,7 @@ Public Class mainForm
                                 showRegExOptions = showRegExOptions Or RegexOptions.IgnoreCase
                             End If
                         Catch ex As Exception
-                            MsgBox("The showRegex element in the settings.xml file is missing some attributes.")
+                            Invoke(New MethodInvoker(Sub() MsgBox("The showRegex element in the settings.xml file is missing some attributes.")))
                         End Try
 
                         Dim shownameMatches As MatchCollection = Regex.Matches(WebSite, showRegEx, showRegExOptions)
@@ -511,7 +513,7 @@ Public Class mainForm
             getWebSite = reader.ReadToEnd
             response.Close()
         Catch ex As WebException When (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) = 0
-            MsgBox("TVMan was unable to download information from the internet." & Chr(13) & "Please ensure you are connected to the internet and TVMan.exe is not being blocked by a firewall.")
+            Invoke(New MethodInvoker(Sub() MsgBox("TVMan was unable to download information from the internet." & Chr(13) & "Please ensure you are connected to the internet and TVMan.exe is not being blocked by a firewall.")))
             SetStatus("Unable to connect to the internet...")
             Return Nothing
         Catch ex As Exception
@@ -568,8 +570,8 @@ Public Class mainForm
             statusBar.Text = "Cancelled!"
         Else
             If txtXMLPath.Text <> "" Then
-                ' STA is set before Start because this thread opens message boxes, and
-                ' Windows Forms dialogs expect a single-threaded apartment.
+                ' STA is set before Start, as Windows Forms expects of a thread that works with
+                ' its controls. The import's messages and dialogs are shown on the window's thread.
                 If importThread Is Nothing Then
                     importThread = New Thread(AddressOf StartImport)
                     importThread.ApartmentState = ApartmentState.STA
@@ -683,9 +685,9 @@ Public Class mainForm
     End Sub
 
     ''' <summary>
-    ''' The import thread changes the window through these (and sets Start! back the same way), on
-    ''' the window's own thread: under Mono, painting a control from two threads at once throws or
-    ''' corrupts memory.
+    ''' The import thread changes the window through these (and sets Start! back, fills the Episode
+    ''' List and shows its messages the same way), on the window's own thread: under Mono, painting a
+    ''' control from two threads at once throws or corrupts memory.
     ''' </summary>
     Private Sub SetStatus(ByVal text As String)
         statusBar.Invoke(New MethodInvoker(Sub() statusBar.Text = text))

@@ -71,10 +71,10 @@ Public Class EpisodeListTests
         Dim spanned As String = Nothing
         Dim items As String() = Import({"a 2x01.avi", "b 2x02.avi", "d 2x04.avi"},
             Sub(list)
-                spanned = Click(list, 0, Function(l) l.btnSpan)
+                spanned = Click(list, 0, Function(l) l.btnSpan) & Drag(list, 1, 3, 1)
                 Harness.Act(list, Sub(l) spanned &= String.Concat(Enumerable.Range(0, 4).Select(Function(i) If(l.Spanned(i), "v", "-"))))
             End Sub, rename:=True)
-        Assert.Equal("abad0v-v-", spanned)
+        Assert.Equal("abad0adab3v-v-", spanned)
         Assert.Equal({"S2 E1 - Man of Science, Man of Faith=02x01 - Man of Science, Man of Faith.avi", "S2 E2 - Adrift (Part 2)=02x02 - Adrift (Part 2).avi",
                       "S2 E3 - Orientation=02x01 - Man of Science, Man of Faith.avi", "S2 E4 - Everybody Hates Hugo=02x04 - Everybody Hates Hugo.avi"}, items)
     End Sub

@@ -24,6 +24,8 @@ Public Class Harness
         ' library is not safe across threads).
         GC.Collect()
         GC.WaitForPendingFinalizers()
+        ' A window used from a thread that does not own it throws, instead of crashing now and then.
+        Control.CheckForIllegalCrossThreadCalls = True
         Me.Root = root
         Dim settingsFile As String = Path.Combine(AppDir, "settings.xml")
         File.Delete(settingsFile)
