@@ -101,19 +101,15 @@ Public Class EpisodeList
     ''' Swaps the filename with the row below. This does nothing on the last row or beyond.
     ''' </summary>
     Public Sub MoveDown(ByVal listPosition As Integer)
-        Dim iCount As Integer
         If lstEpisodes.Items.Count - 1 <= listPosition Then Exit Sub
-        iCount = 0
         Dim tmp As String = lstEpisodes.Items(listPosition + 1).SubItems(1).Text
         lstEpisodes.Items(listPosition + 1).SubItems(1).Text = lstEpisodes.Items(listPosition).SubItems(1).Text
         lstEpisodes.Items(listPosition).SubItems(1).Text = tmp
     End Sub
 
     Public Sub MoveUp(ByVal listPosition As Integer)
-        Dim iCount As Integer
         ' Row 0 has nothing above it to swap with.
         If listPosition <= 0 Then Exit Sub
-        iCount = 0
         Dim tmp As String = lstEpisodes.Items(listPosition - 1).SubItems(1).Text
         lstEpisodes.Items(listPosition - 1).SubItems(1).Text = lstEpisodes.Items(listPosition).SubItems(1).Text
         lstEpisodes.Items(listPosition).SubItems(1).Text = tmp
@@ -151,11 +147,9 @@ Public Class EpisodeList
     ''' example, A,B,C,D with listPosition 1 gives A,C,D,B.
     ''' </summary>
     Public Sub MoveLast(ByVal listPosition As Integer)
-        Dim iCount As Integer
         If lstEpisodes.Items.Count - 1 <= listPosition Then Exit Sub
         Dim tmp2 As String = lstEpisodes.Items(listPosition).SubItems(1).Text
         Dim tmp As String
-        iCount = 0
         For i As Integer = lstEpisodes.Items.Count - 1 To 0 Step -1
             If i = lstEpisodes.Items.Count - 1 Then
                 tmp = lstEpisodes.Items(i).SubItems(1).Text
@@ -384,7 +378,6 @@ Public Class EpisodeList
         Dim pt As Point
         pt = lstEpisodes.PointToClient(New Point(e.X, e.Y))
         Dim x As Integer = pt.X
-        pt = lstEpisodes.PointToClient(New Point(e.X, e.Y))
         Dim y As Integer = pt.Y
 
         ' Only dropped ListViewItem data is handled, and any other data is ignored.

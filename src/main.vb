@@ -7,8 +7,7 @@ Module main
     Public Sub Main()
         ' The STAThread attribute has already set the apartment state to STA
         ' Initialize the main form
-        Dim mf As New mainForm()
-        Application.Run(mf)
+        Application.Run(New mainForm())
     End Sub
 
 End Module

@@ -183,8 +183,6 @@ Public Class mainForm
     End Sub
 
     Private Sub StartImport()
-        Dim version As String
-
         If lstPaths.Items.Count < 1 Then
             Invoke(New MethodInvoker(Sub() MsgBox("Please add a path to your TV Episodes first.")))
             EnableForm()
@@ -764,10 +762,6 @@ Public Class mainForm
     ''' collapse to a single space, and the ends are not trimmed.
     ''' </summary>
     Public Function removeHTML(ByVal text As String) As String
-        Dim RE As Regex
-        Dim REOptions As RegexOptions
-        REOptions = RegexOptions.Singleline Or RegexOptions.IgnoreCase
-
         text = Regex.Replace(text, "<.*?>", "")
         text = Regex.Replace(text, "&nbsp;", " ")
         text = Regex.Replace(text, "\s+", " ")
