@@ -201,33 +201,33 @@ Public Class EpisodeList
 
     Private Sub btnUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUp.Click
         If lstEpisodes.SelectedIndices.Count <= 0 Then Exit Sub
-        MoveUp(CInt(lstEpisodes.SelectedIndices(0)))
+        MoveUp(lstEpisodes.SelectedIndices(0))
         lstEpisodes.Focus()
         ' The file moved up, so the selection follows it. MultiSelect is off, so this replaces the
         ' old selection.
         If lstEpisodes.SelectedIndices(0) > 0 Then _
-            lstEpisodes.Items(CInt(lstEpisodes.SelectedIndices(0)) - 1).Selected = True
+            lstEpisodes.Items(lstEpisodes.SelectedIndices(0) - 1).Selected = True
     End Sub
 
     Private Sub btnDown_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDown.Click
         If lstEpisodes.SelectedIndices.Count <= 0 Then Exit Sub
-        MoveDown(CInt(lstEpisodes.SelectedIndices(0)))
+        MoveDown(lstEpisodes.SelectedIndices(0))
         lstEpisodes.Focus()
         ' Follows the moved file down, but not past the last row.
         If lstEpisodes.Items.Count - 1 > lstEpisodes.SelectedIndices(0) Then _
-            lstEpisodes.Items(CInt(lstEpisodes.SelectedIndices(0)) + 1).Selected = True
+            lstEpisodes.Items(lstEpisodes.SelectedIndices(0) + 1).Selected = True
     End Sub
 
     Private Sub btnFirst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFirst.Click
         If lstEpisodes.SelectedIndices.Count <= 0 Then Exit Sub
-        MoveFirst(CInt(lstEpisodes.SelectedIndices(0)))
+        MoveFirst(lstEpisodes.SelectedIndices(0))
         lstEpisodes.Focus()
         lstEpisodes.Items(0).Selected = True
     End Sub
 
     Private Sub btnLast_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLast.Click
         If lstEpisodes.SelectedIndices.Count <= 0 Then Exit Sub
-        MoveLast(CInt(lstEpisodes.SelectedIndices(0)))
+        MoveLast(lstEpisodes.SelectedIndices(0))
         lstEpisodes.Focus()
         lstEpisodes.Items(lstEpisodes.Items.Count - 1).Selected = True
     End Sub
@@ -255,7 +255,7 @@ Public Class EpisodeList
     ''' </summary>
     Private Sub btnSpan_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSpan.Click
         If lstEpisodes.SelectedIndices.Count <= 0 Then Exit Sub
-        Dim listPosition As Integer = CInt(lstEpisodes.SelectedIndices(0))
+        Dim listPosition As Integer = lstEpisodes.SelectedIndices(0)
         Dim iCount As Integer = 0
         Dim tmp As String
 
@@ -306,7 +306,7 @@ Public Class EpisodeList
 
     Private Sub btnRemoveFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveFile.Click
         If lstEpisodes.SelectedIndices.Count <= 0 Then Exit Sub
-        Dim listPosition As Integer = CInt(lstEpisodes.SelectedIndices(0))
+        Dim listPosition As Integer = lstEpisodes.SelectedIndices(0)
         ' A row with no episode holds only this file, so the whole row goes. Otherwise only the
         ' filename is cleared and the episode row stays.
         If lstEpisodes.Items(listPosition).SubItems(0).Text = "" Then
@@ -319,7 +319,7 @@ Public Class EpisodeList
 
     Private Sub btnRemoveEp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemoveEp.Click
         If lstEpisodes.SelectedIndices.Count <= 0 Then Exit Sub
-        Dim listPosition As Integer = CInt(lstEpisodes.SelectedIndices(0))
+        Dim listPosition As Integer = lstEpisodes.SelectedIndices(0)
         ' EpisodeTitles holds the episode rows' titles only, so the episode's index there counts the
         ' episode rows above it. A file-only row has no episode, and -1 drops nothing.
         Dim episodeIndex As Integer = -1
