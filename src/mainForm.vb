@@ -511,7 +511,7 @@ Public Class mainForm
             getWebSite = reader.ReadToEnd
             response.Close()
         Catch ex As WebException When (Thread.CurrentThread.ThreadState And ThreadState.AbortRequested) = 0
-            Invoke(New MethodInvoker(Sub() MsgBox("TVMan was unable to download information from the internet." & Chr(13) & "Please ensure you are connected to the internet and TVMan.exe is not being blocked by a firewall.")))
+            Invoke(New MethodInvoker(Sub() MsgBox("TVMan was unable to download information from the internet." & vbCr & "Please ensure you are connected to the internet and TVMan.exe is not being blocked by a firewall.")))
             SetStatus("Unable to connect to the internet...")
             Return Nothing
         Catch ex As Exception
@@ -747,7 +747,7 @@ Public Class mainForm
 
                 Case "|"
 
-                Case Chr(34)
+                Case ControlChars.Quote
 
                 Case Else
                     LegalName = LegalName & FileName.Substring(Counter, 1)
