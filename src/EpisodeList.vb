@@ -455,21 +455,21 @@ Public Class EpisodeList
     End Sub
 
     ''' <summary>
-    ''' Despite its name, distanceTop is measured from the bottom edge. In the lower half it scrolls
+    ''' distanceBottom is measured from the bottom edge. In the lower half it scrolls
     ''' the next row into view, and in the upper half the previous one. With height 251 and y 200,
-    ''' distanceTop is 51, so the list scrolls down.
+    ''' distanceBottom is 51, so the list scrolls down.
     ''' </summary>
     Private Sub lstEpisodes_DragOver(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles lstEpisodes.DragOver
         If TypeOf (sender) Is ListView Then
             Dim lv As ListView = CType(sender, ListView)
-            Dim distanceTop As Integer = lv.Height - lv.PointToClient(New Point(e.X, e.Y)).Y
-            If (distanceTop < lv.Height / 2) And (distanceTop > 0) Then
+            Dim distanceBottom As Integer = lv.Height - lv.PointToClient(New Point(e.X, e.Y)).Y
+            If (distanceBottom < lv.Height / 2) And (distanceBottom > 0) Then
                 Dim itemAbove As ListViewItem = lv.GetItemAt(lv.PointToClient(New Point(e.X, e.Y)).X, lv.PointToClient(New Point(e.X, e.Y)).Y)
                 If itemAbove IsNot Nothing AndAlso lv.Items.Count - 1 > itemAbove.Index Then
                     lv.EnsureVisible(itemAbove.Index + 1)
                 End If
             End If
-            If (distanceTop > lv.Height / 2) And (distanceTop < lv.Height) Then
+            If (distanceBottom > lv.Height / 2) And (distanceBottom < lv.Height) Then
                 Dim itemBelow As ListViewItem = lv.GetItemAt(lv.PointToClient(New Point(e.X, e.Y)).X, lv.PointToClient(New Point(e.X, e.Y)).Y)
                 If itemBelow IsNot Nothing AndAlso itemBelow.Index >= 1 Then
                     lv.EnsureVisible(itemBelow.Index - 1)

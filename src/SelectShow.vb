@@ -15,7 +15,7 @@ Public Class SelectShow
     ''' <summary>
     ''' The name of the show folder, shown so the user knows which folder the choice is for.
     ''' </summary>
-    Public WriteOnly Property FolderPath() As String
+    Public WriteOnly Property FolderName() As String
         Set(ByVal Value As String)
             lblFolder.Text = "Select the show for the folder '" & Value & "':"
         End Set

@@ -262,16 +262,16 @@ Public Class mainForm
             Dim lvItem As ListViewItem
             For Each lvItem In lstPaths.Items
                 If Directory.Exists(lvItem.SubItems.Item(0).Text) Then
-                    Dim dir_info As String
-                    For Each dir_info In Directory.GetDirectories(lvItem.SubItems.Item(0).Text)
+                    Dim showFolder As String
+                    For Each showFolder In Directory.GetDirectories(lvItem.SubItems.Item(0).Text)
                         ' This is reset for each show folder so that a URL from the previous show
                         ' never carries over.
                         episodeURL = ""
-                        SetStatus("Searching for show: " & dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1))
+                        SetStatus("Searching for show: " & showFolder.Substring(showFolder.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1))
 
                         ' The search term is the show folder's own name, with spaces written as
                         ' %20.
-                        Dim WebSite As String = getWebSite("http://www.tv.com/search.php?type=11&stype=program&qs=" & dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1).Replace(" ", "%20") & "&tag=filter;tv_shows")
+                        Dim WebSite As String = getWebSite("http://www.tv.com/search.php?type=11&stype=program&qs=" & showFolder.Substring(showFolder.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1).Replace(" ", "%20") & "&tag=filter;tv_shows")
                         ' Nothing means the download failed. In that case the whole import stops,
                         ' not just this folder.
                         If WebSite = Nothing Then
@@ -310,7 +310,7 @@ Public Class mainForm
                         ' the folder name becomes the show name and the URL is left empty.
                         If shownameMatches.Count > 1 Then
                             selectShowFrm = New SelectShow
-                            selectShowFrm.FolderPath = dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
+                            selectShowFrm.FolderName = showFolder.Substring(showFolder.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
                             Dim Match As Match
                             For Each Match In shownameMatches
@@ -328,10 +328,10 @@ Public Class mainForm
                             showName = shownameMatches(0).Groups("show").Value
                         Else
                             showURL = ""
-                            showName = dir_info.Substring(dir_info.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
+                            showName = showFolder.Substring(showFolder.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
                         End If
 
-                        tvXML.SelectSingleNode("//database").AppendChild(recurseFolders(dir_info))
+                        tvXML.SelectSingleNode("//database").AppendChild(recurseFolders(showFolder))
                     Next
                 End If
             Next
