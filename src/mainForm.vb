@@ -186,8 +186,6 @@ Public Class mainForm
         If lstPaths.Items.Count < 1 Then
             Invoke(New MethodInvoker(Sub() MsgBox("Please add a path to your TV Episodes first.")))
             EnableForm()
-
-            btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
             Exit Sub
         End If
 
@@ -276,7 +274,6 @@ Public Class mainForm
                         ' not just this folder.
                         If WebSite = Nothing Then
                             EnableForm()
-                            btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
                             Exit Sub
                         End If
 
@@ -286,7 +283,6 @@ Public Class mainForm
                         Catch ex As Exception
                             Invoke(New MethodInvoker(Sub() MsgBox("The showRegex element in the settings.xml file does not exist.")))
                             EnableForm()
-                            btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
                             Exit Sub
                         End Try
 
@@ -368,7 +364,6 @@ Public Class mainForm
             SetStatus("Import complete! XML Saved.")
 
             EnableForm()
-            btnStart.Invoke(New MethodInvoker(Sub() btnStart.Text = "Start!"))
 
             tvXML = Nothing
         Catch ex1 As ThreadAbortException
@@ -563,7 +558,6 @@ Public Class mainForm
         If btnBrowseSource.Enabled = False Then
             importThread.Abort()
 
-            btnStart.Text = "Start!"
             EnableForm()
             statusBar.Text = "Cancelled!"
         Else
@@ -683,9 +677,9 @@ Public Class mainForm
     End Sub
 
     ''' <summary>
-    ''' The import thread changes the window through these (and sets Start! back, fills the Episode
-    ''' List and shows its messages the same way), on the window's own thread: under Mono, painting a
-    ''' control from two threads at once throws or corrupts memory.
+    ''' The import thread changes the window through these (and fills the Episode List and shows its
+    ''' messages the same way), on the window's own thread: under Mono, painting a control from two
+    ''' threads at once throws or corrupts memory. EnableForm also sets Start! back.
     ''' </summary>
     Private Sub SetStatus(ByVal text As String)
         statusBar.Invoke(New MethodInvoker(Sub() statusBar.Text = text))
@@ -696,6 +690,7 @@ Public Class mainForm
             Invoke(New MethodInvoker(AddressOf EnableForm))
             Exit Sub
         End If
+        btnStart.Text = "Start!"
         btnBrowseSource.Enabled = True
         btnRemove.Enabled = True
         txtExtensions.Enabled = True
